@@ -1,0 +1,3 @@
+Module Export
+    Public Path As String
+End Module
