@@ -1,0 +1,3 @@
+Public Class FrmChartFx
+
+End Class
