@@ -214,10 +214,12 @@ Module ChartFX
                             If value2.IsValid Then
                                 dp = mview.HorizontalAxis.Sections(i).Datapoint
                                 If dp.Cardinality > 0 Then
-                                    dim_str = dp.GetDimValue(dp.Cardinality - 1).ToString
-                                    If dp.Cardinality > 1 Then
-                                        head = dp.GetDimValue(0).ToString
-                                        dim_str = head & "/" & dim_str
+                                    If Not IsNothing(dp.GetDimValue(dp.Cardinality - 1)) Then
+                                        dim_str = dp.GetDimValue(dp.Cardinality - 1).ToString
+                                        If dp.Cardinality > 1 Then
+                                            head = dp.GetDimValue(0).ToString
+                                            dim_str = head & "/" & dim_str
+                                        End If
                                     End If
                                 End If
                                 .Data(x + j, i) = value2.Value
@@ -230,9 +232,11 @@ Module ChartFX
                         If mview.VerticalAxis.Sections(j).Datapoint.Cardinality > 0 Then
                             dp = mview.VerticalAxis.Sections(j).Datapoint
                             For ii = 0 To dp.Cardinality - 1
-                                dim_str = dim_str & dp.GetDimValue(ii).ToString & "/"
+                                If Not IsNothing(dp.GetDimValue(ii)) Then
+                                    dim_str = dim_str & dp.GetDimValue(ii).ToString & "/"
+                                End If
                             Next
-                            dim_str = dim_str.Substring(0, dim_str.Length - 1)
+                            If dim_str <> "" Then dim_str = dim_str.Substring(0, dim_str.Length - 1)
                             .Series(x + j).Text = dim_str
                         End If
                         dim_str = ""
@@ -345,14 +349,16 @@ Module ChartFX
                         If value.IsValid Then
                             dp = mview.HorizontalAxis.Sections(i).Datapoint
                             If dp.Cardinality > 0 Then
-                                dim_str = dp.GetDimValue(dp.Cardinality - 1).ToString
-                                If dp.Cardinality > 1 Then
-                                    head = dp.GetDimValue(0).ToString
-                                    dim_str = head & "/" & dim_str
+                                If Not IsNothing(dp.GetDimValue(dp.Cardinality - 1)) Then
+                                    dim_str = dp.GetDimValue(dp.Cardinality - 1).ToString
+                                    If dp.Cardinality > 1 Then
+                                        head = dp.GetDimValue(0).ToString
+                                        dim_str = head & "/" & dim_str
+                                    End If
                                 End If
                             End If
 
-                            .Data(i2, i) = value2.Value
+                            .Data(i2, i) = If(value2.IsValid, value2.Value, 0)
 
                             If value2.IsValid Then
                                 ' Mode 1 uses the value as the radius; mode 2 gives the radius of
@@ -385,9 +391,11 @@ Module ChartFX
                         dp = mview.VerticalAxis.Sections(j).Datapoint
                         'añade el nombre de la variable en Y
                         For ii = 0 To dp.Cardinality - 1
-                            dim_str = dim_str & dp.GetDimValue(ii).ToString & "/"
+                            If Not IsNothing(dp.GetDimValue(ii)) Then
+                                dim_str = dim_str & dp.GetDimValue(ii).ToString & "/"
+                            End If
                         Next
-                        dim_str = dim_str.Substring(0, dim_str.Length - 1)
+                        If dim_str <> "" Then dim_str = dim_str.Substring(0, dim_str.Length - 1)
                         .Series(i2).Text = dim_str
                         .Series(p).Text = "Size"
                     End If

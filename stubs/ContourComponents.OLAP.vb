@@ -165,8 +165,9 @@ Namespace ContourComponents.OLAP
             End Get
         End Property
 
+        ''' <summary>Nothing for an empty member.</summary>
         Public Function GetDimValue(ByVal k As Integer) As Object
-            Return mValues(k)
+            Return If(IsDBNull(mValues(k)), Nothing, mValues(k))
         End Function
 
         Friend Function Matches(ByVal row As DataRow) As Boolean

@@ -12,10 +12,14 @@ Public Class ChartFXTests
     Private Shared ReadOnly Filas As String() = {"Norte,N1,Ene,10", "Norte,N1,Feb,5", "Norte,N2,Ene,7", "Sur,S1,Ene,3", "Sur,S1,Feb,4"}
     ' The second fact, one value for each row; Sur/Feb has none.
     Private Shared ReadOnly Importes As String() = {"100.5", "50", "70", "30", ""}
+    ' A two-fact row with no region and no month.
+    Private Const FilaSinNombres As String = ",X1,,2,20"
 
-    Private Shared Function Abrir(ByVal nombre As String, ByVal dosHechos As Boolean) As frmPass
+    Private Shared Function Abrir(ByVal nombre As String, ByVal dosHechos As Boolean,
+                                  Optional ByVal sinNombres As Boolean = False) As frmPass
         Dim archivo = System.IO.Path.Combine(System.IO.Path.GetTempPath, nombre)
         Dim lineas = Filas.Select(Function(fila, k) fila & If(dosHechos, "," & Importes(k), ""))
+        If sinNombres Then lineas = lineas.Concat({FilaSinNombres})
         File.WriteAllLines(archivo, {Cabecera & If(dosHechos, ",Importe", "")}.Concat(lineas))
         Dim ventana As New frmPass
         ventana.Abrir(archivo)
@@ -85,6 +89,13 @@ Public Class ChartFXTests
         grafico = UltimoGrafico()
         Assert.True(grafico.View3D.Enabled)
         Assert.Equal(Gallery.Pie, grafico.Series(2).Gallery)
+
+        ' An empty region names its series "" and an empty month labels its point "".
+        Abrir("sinnombres.csv", True, True).tsbLineas.PerformClick()
+        grafico = UltimoGrafico()
+        Assert.Equal("", grafico.Series(5).Text)
+        Assert.Equal("", grafico.AxisX.Labels(2))
+        Assert.Equal(20.0, grafico.Data(5, 2))
     End Sub
 
     <Fact>
@@ -105,6 +116,12 @@ Public Class ChartFXTests
             ' Sur/Feb has no second fact: its value and size are 0.
             Assert.Equal({0.0, 0.0}, {grafico.Data(2, 1), grafico.Data(3, 1)})
         Next
+
+        ' An empty region and month still give a bubble.
+        Abrir("burbujassinnombres.csv", True, True).tsmRadio.PerformClick()
+        Dim sinNombres = UltimoGrafico()
+        Assert.Equal({"", "Size"}, {sinNombres.Series(4).Text, sinNombres.Series(5).Text})
+        Assert.Equal({20.0, 2.0}, {sinNombres.Data(4, 2), sinNombres.Data(5, 2)})
     End Sub
 
     <Fact>
