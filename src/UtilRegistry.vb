@@ -44,6 +44,7 @@ Public Class UtilRegistry
             Dim valorProg As String = GetProgId(ext)
             regKey = Registry.ClassesRoot.CreateSubKey(ext)
             regKey.SetValue("", progId)
+            regKey.Close()
             regKey = Registry.ClassesRoot.CreateSubKey(progId)
             regKey.SetValue("", descripcion)
 
