@@ -275,7 +275,7 @@ Module ChartFX
             IdPest_2 = IdPest_2 + 1
             NombreTab = NombreTab & IdPest_2 & ": " & StrTab
 
-            Dim tab As New FarsiLibrary.Win.FATabStripItem(NombreTab.ToString(), Nothing)
+            Dim tab As New FarsiLibrary.Win.FATabStripItem(NombreTab, Nothing)
             FrmChartFx.FatTabCnt.AddTab(tab, True)
 
             tab.Controls.Add(chart)
@@ -442,7 +442,7 @@ Module ChartFX
             Dim NombreTab As String = "Graph "
             IdPest_2 = IdPest_2 + 1
             NombreTab = NombreTab & IdPest_2 & ": " & StrTab
-            Dim tab As New FarsiLibrary.Win.FATabStripItem(NombreTab.ToString(), Nothing)
+            Dim tab As New FarsiLibrary.Win.FATabStripItem(NombreTab, Nothing)
             FrmChartFx.FatTabCnt.AddTab(tab, True)
 
             tab.Controls.Add(chart)
