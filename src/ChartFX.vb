@@ -61,7 +61,6 @@ Module ChartFX
 
     Public Sub Generar_Grafico(ByVal Cgrid As ContourGrid, ByVal StrTab As String, _
                                 Optional ByVal BarrasOLineas As Gallery = Gallery.Bar)
-        Dim p As Long
         Dim x As Long
         Dim i As Long
         Dim j As Long
@@ -139,7 +138,6 @@ Module ChartFX
                             ' Invalid cells are plotted as 0 and do not update the point label.
                             .Data(j, i) = 0
                         End If
-                        p = p + 1
                     Next
 
                     ' Series names are set only when the vertical section has dimension values.
